@@ -118,11 +118,11 @@ Public Class frmHaupt
                 Case True
                     MsgBox("Source folder can't be equals destination or C:\ folder!!!", MsgBoxStyle.Information + MsgBoxStyle.SystemModal)
                 Case False
-                    ' The stored folder always ends in "\". Both the path mapping and the
-                    ' "Log.log" concatenation depend on that.
-                    Select Case Strings.Right(DialogFolderBrowser_.SelectedPath, 1) <> "\"
+                    ' The stored folder always ends in the directory separator ("\" on Windows). Both
+                    ' the path mapping and the "Log.log" concatenation depend on that.
+                    Select Case Strings.Right(DialogFolderBrowser_.SelectedPath, 1) <> IO.Path.DirectorySeparatorChar
                         Case True
-                            My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath & "\"
+                            My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar
                         Case False
                             My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath
                     End Select
@@ -155,9 +155,9 @@ Public Class frmHaupt
                 Case True
                     MsgBox("Destination folder can't be equals source or C:\ folder!!!", MsgBoxStyle.Information + MsgBoxStyle.SystemModal)
                 Case False
-                    Select Case Strings.Right(DialogFolderBrowser_.SelectedPath, 1) <> "\"
+                    Select Case Strings.Right(DialogFolderBrowser_.SelectedPath, 1) <> IO.Path.DirectorySeparatorChar
                         Case True
-                            My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath & "\"
+                            My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar
                         Case False
                             My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath
                     End Select
@@ -238,7 +238,8 @@ Public Class frmHaupt
 
 
         For index As Integer = 0 To SourceMeasurementRoutines.Count - 1
-            ' This relies on both folder settings ending in "\", which the browse handlers ensure.
+            ' This relies on both folder settings ending in the directory separator, which the
+            ' browse handlers ensure.
             DestinationFullFileName = SourceMeasurementRoutines(index).Replace(My.Settings.SourceFolder, My.Settings.DestinationFolder)
 
             If PartProgramConverted(LogFileInformations, DestinationFullFileName) = False Then
@@ -318,7 +319,7 @@ Public Class frmHaupt
         Thread.Sleep(100)
 
         ' Opens the log with the program associated with .log files once the loop ends.
-        System.Diagnostics.Process.Start(My.Settings.DestinationFolder & "Log.log")
+        OpenWithAssociatedProgram(My.Settings.DestinationFolder & "Log.log")
 
         DestinationFullFileName = String.Empty
         
@@ -634,11 +635,23 @@ Public Class frmHaupt
         Select Case ClickedMenuItemString
             Case "Open folder"
                 If IO.Directory.Exists(tbxSourceFolder.Text) Then
-                    Process.Start(tbxSourceFolder.Text)
+                    OpenWithAssociatedProgram(tbxSourceFolder.Text)
                 End If
             Case Else
                 Exit Sub
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' Opens a document or folder with its associated program. Mono's shell execute never reaches
+    ''' xdg-open on Unix, so the path is handed to xdg-open there.
+    ''' </summary>
+    Private Sub OpenWithAssociatedProgram(PathToOpen As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & PathToOpen & """")
+        Else
+            Process.Start(PathToOpen)
+        End If
     End Sub
 
     Private Sub txtDestinationFolder_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -647,7 +660,7 @@ Public Class frmHaupt
         Select Case ClickedMenuItemString
             Case "Open folder"
                 If IO.Directory.Exists(txtDestinationFolder.Text) Then
-                    Process.Start(txtDestinationFolder.Text)
+                    OpenWithAssociatedProgram(txtDestinationFolder.Text)
                 End If
             Case Else
                 Exit Sub
