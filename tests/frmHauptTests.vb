@@ -253,7 +253,7 @@ Public Class frmHauptTests
         Dim Source = NewFolder(), Destination = NewFolder()
         WriteFile(Source & "done.prg", "LINE")
         WriteFile(Source & "new.prg", "LINE")
-        WriteFile(Destination & "Log.log", "earlier run", (Source & "DONE.PRG").ToUpper & vbTab & "|" & vbTab & "fail")
+        WriteFile(Destination & "Log.log", "earlier run", Logged((Source & "DONE.PRG").ToUpper, "fail"))
 
         Using Form = ShowForm(Source, Destination, False, False)
             Convert(Form)
