@@ -113,8 +113,9 @@ Public Class frmHaupt
 
         If Result = Windows.Forms.DialogResult.OK Then
 
-            ' The chosen folder may not equal the other folder or the C:\ root.
-            Select Case My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath Or DialogFolderBrowser_.SelectedPath = "C:\"
+            ' The chosen folder may not equal the other folder, which is stored with a trailing
+            ' separator, or the C:\ root.
+            Select Case My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath Or My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar Or DialogFolderBrowser_.SelectedPath = "C:\"
                 Case True
                     MsgBox("Source folder can't be equals destination or C:\ folder!!!", MsgBoxStyle.Information + MsgBoxStyle.SystemModal)
                 Case False
@@ -151,7 +152,7 @@ Public Class frmHaupt
 
         If Result = Windows.Forms.DialogResult.OK Then
 
-            Select Case My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath Or DialogFolderBrowser_.SelectedPath = "C:\"
+            Select Case My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath Or My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar Or DialogFolderBrowser_.SelectedPath = "C:\"
                 Case True
                     MsgBox("Destination folder can't be equals source or C:\ folder!!!", MsgBoxStyle.Information + MsgBoxStyle.SystemModal)
                 Case False

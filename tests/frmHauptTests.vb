@@ -98,12 +98,29 @@ Public Class frmHauptTests
     End Sub
 
     <Fact>
-    Public Sub Browse_StoresTheChosenFolderAndRefusesTheDestination()
+    Public Sub Browse_StoresTheChosenFolderAndRefusesTheOtherOne()
         Dim Source = NewFolder(), Destination = Path.Combine(TestMachine.Scratch, Path.GetRandomFileName())
-        ' Presses OK in each dialog that opens; the folder dialog opens at the folder stored before.
+        ' Presses OK in each dialog that opens; the folder dialog opens at the folder stored before,
+        ' unless Chosen is picked in its tree first, as a user does with the mouse.
+        Dim Chosen As String = Nothing
         Dim Accepting As New Timer With {.Interval = 200}
         AddHandler Accepting.Tick, Sub()
                                        For Each Dialog In Application.OpenForms.Cast(Of Form).Where(Function(Open) Open.Modal).ToArray()
+                                           Dim Tree = Dialog.Controls.OfType(Of TreeView).FirstOrDefault()
+
+                                           If Tree IsNot Nothing AndAlso Chosen IsNot Nothing Then
+                                               Dim Node = Tree.Nodes(0).Nodes(1)
+                                               Node.Expand()
+                                               Node = Node.Nodes(0)
+
+                                               For Each Part In Chosen.Split({Separator}, StringSplitOptions.RemoveEmptyEntries)
+                                                   Node.Expand()
+                                                   Node = Node.Nodes.Cast(Of TreeNode).Single(Function(Child) Child.Text = Part)
+                                               Next
+
+                                               Tree.SelectedNode = Node
+                                           End If
+
                                            Dialog.AcceptButton.PerformClick()
                                        Next
                                    End Sub
@@ -118,13 +135,12 @@ Public Class frmHauptTests
             Assert.Equal(Source, Form.tbxSourceFolder.Text)
             Assert.True(Form.butConvert.Enabled)
 
-            ' Both folders stored as one, as a destination chosen without the separator leaves them.
-            My.Settings.SourceFolder = Destination
-            My.Settings.DestinationFolder = Destination
-            Form.butSourceFolder.PerformClick()
+            Chosen = Source
+            Form.butDestinationFolder.PerformClick()
             Accepting.Stop()
-            Assert.Equal(Destination, My.Settings.SourceFolder)
-            Assert.Equal(Source, Form.tbxSourceFolder.Text)
+            Assert.Equal(Destination & Separator, My.Settings.DestinationFolder)
+            Assert.Equal(Destination & Separator, Form.txtDestinationFolder.Text)
+            Assert.Equal(Source, My.Settings.SourceFolder)
         End Using
     End Sub
 
