@@ -131,7 +131,7 @@ Public Class frmHaupt
                     tbxSourceFolder.Text = My.Settings.SourceFolder
 
                     If tbxSourceFolder.Text <> "..." And txtDestinationFolder.Text <> "..." Then
-                        butConvert.Enabled = (IO.Directory.Exists(tbxSourceFolder.Text) And IO.Directory.Exists(txtDestinationFolder.Text))
+                        butConvert.Enabled = (IO.Directory.Exists(tbxSourceFolder.Text) And IO.Directory.Exists(txtDestinationFolder.Text)) And Not ConvertMeasurementRoutines_.IsAlive
                     Else
                         butConvert.Enabled = False
                     End If
@@ -166,7 +166,7 @@ Public Class frmHaupt
                     txtDestinationFolder.Text = My.Settings.DestinationFolder
 
                     If txtDestinationFolder.Text <> "..." And tbxSourceFolder.Text <> "..." Then
-                        butConvert.Enabled = (IO.Directory.Exists(tbxSourceFolder.Text) And IO.Directory.Exists(txtDestinationFolder.Text))
+                        butConvert.Enabled = (IO.Directory.Exists(tbxSourceFolder.Text) And IO.Directory.Exists(txtDestinationFolder.Text)) And Not ConvertMeasurementRoutines_.IsAlive
                     Else
                         butConvert.Enabled = False
                     End If
@@ -196,6 +196,8 @@ Public Class frmHaupt
     End Function
 
     Private Sub butConvert_Click(sender As Object, e As EventArgs) Handles butConvert.Click
+        ' Convert stays disabled while a run is in progress; the run's end and Stop enable it again.
+        butConvert.Enabled = False
         butStopConvertation.Enabled = True
         PCD_App.Visible = PCDMISVisible
         ' A new Thread is needed for every run because a started thread can't be started again.
@@ -329,6 +331,7 @@ Public Class frmHaupt
                 Sub()
                     CurConvertionInfo.Text = String.Empty
                     StopConvertation.Enabled = False
+                    butConvert.Enabled = True
 
                     If ConvertMeasurementRoutines_.IsAlive = True Then
                         ConvertMeasurementRoutines_.Abort()
@@ -338,6 +341,7 @@ Public Class frmHaupt
         Else
             CurConvertionInfo.Text = String.Empty
             StopConvertation.Enabled = False
+            butConvert.Enabled = True
 
             If ConvertMeasurementRoutines_.IsAlive = True Then
                 ConvertMeasurementRoutines_.Abort()
@@ -408,11 +412,13 @@ Public Class frmHaupt
                 Sub()
                     CurConvertionInfo.Text = String.Empty
                     StopConvertation.Enabled = False
+                    butConvert.Enabled = True
                 End Sub
             )
         Else
             CurConvertionInfo.Text = String.Empty
             StopConvertation.Enabled = False
+            butConvert.Enabled = True
         End If
     End Sub
 

@@ -67,11 +67,12 @@ Public Class frmHauptTests
     End Sub
 
     ''' <summary>
-    ''' Clicks Convert and waits until the run has ended and disabled Stop.
+    ''' Clicks Convert and waits until the run has ended, disabled Stop and enabled Convert again.
     ''' </summary>
     Private Shared Function Convert(Form As frmHaupt) As String()
         Form.butConvert.PerformClick()
         WaitUntil(Function() Not Form.butStopConvertation.Enabled)
+        Assert.True(Form.butConvert.Enabled)
         Return File.ReadAllLines(My.Settings.DestinationFolder & "Log.log")
     End Function
 
@@ -206,6 +207,7 @@ Public Class frmHauptTests
             WaitUntil(Function() Form.lblCurConvertionInfo.Text = "waits.prg")
             Dim Opening = Date.Now.AddSeconds(1)
             WaitUntil(Function() Date.Now > Opening)
+            Assert.False(Form.butConvert.Enabled)
 
             Form.butStopConvertation.PerformClick()
 
@@ -213,6 +215,7 @@ Public Class frmHauptTests
             Assert.False(File.Exists(Destination & "waits.prg^"))
             Assert.Equal(String.Empty, Form.lblCurConvertionInfo.Text)
             Assert.False(Form.butStopConvertation.Enabled)
+            Assert.True(Form.butConvert.Enabled)
         End Using
     End Sub
 
