@@ -272,7 +272,7 @@ Public Class frmHaupt
                     If IO.File.Exists(CADSourcePath & ".CAD") Then
                         ' "D:\Out\x.prg" becomes "D:\Out\x.CAD", so the CAD file keeps the
                         ' routine's base name beside the copy.
-                        Dim CADDestinationPath As String = DestinationFullFileName.Replace(Path.GetExtension(DestinationFullFileName), ".CAD")
+                        Dim CADDestinationPath As String = Path.ChangeExtension(DestinationFullFileName, ".CAD")
                         FileCopy(CADSourcePath & ".CAD", CADDestinationPath)
                     End If
                 End If
