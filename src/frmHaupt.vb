@@ -604,7 +604,8 @@ Public Class frmHaupt
 #Region "Open folder from textbox in right click charms"
 
     ''' <summary>
-    ''' A new menu is built on every mouse press, but it is only shown for the right button.
+    ''' A new menu is built on every mouse press, but it is only shown for the right button. It is
+    ''' disposed once it has closed, or at once when it isn't shown.
     ''' </summary>
     Private Sub tbxSourceFolder_MouseDown(sender As Object, e As MouseEventArgs) Handles tbxSourceFolder.MouseDown
         Dim Sub_Menu_Item As New ToolStripMenuItem
@@ -612,11 +613,14 @@ Public Class frmHaupt
 
         Sub_Menu_Item = New ToolStripMenuItem("Open folder")
         AddHandler Sub_Menu_Item.Click, AddressOf tbxSourceFolder_Click
+        AddHandler oMain_Menu.Closed, Sub() BeginInvoke(New Action(AddressOf oMain_Menu.Dispose))
 
         oMain_Menu.Items.Add(Sub_Menu_Item)
 
         If e.Button = MouseButtons.Right Then
             oMain_Menu.Show(sender, e.Location)
+        Else
+            oMain_Menu.Dispose()
         End If
     End Sub
 
@@ -626,11 +630,14 @@ Public Class frmHaupt
 
         Sub_Menu_Item = New ToolStripMenuItem("Open folder")
         AddHandler Sub_Menu_Item.Click, AddressOf txtDestinationFolder_Click
+        AddHandler oMain_Menu.Closed, Sub() BeginInvoke(New Action(AddressOf oMain_Menu.Dispose))
 
         oMain_Menu.Items.Add(Sub_Menu_Item)
 
         If e.Button = MouseButtons.Right Then
             oMain_Menu.Show(sender, e.Location)
+        Else
+            oMain_Menu.Dispose()
         End If
     End Sub
 
