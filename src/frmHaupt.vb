@@ -298,7 +298,7 @@ Public Class frmHaupt
 
                     FileOpen(FileNr, My.Settings.DestinationFolder & "Log.log", OpenMode.Append)
 
-                    PrintLine(FileNr, SourceMeasurementRoutines(index).ToString & vbTab & "|" & vbTab & "success")
+                    PrintLine(FileNr, SourceMeasurementRoutines(index) & vbTab & "|" & vbTab & "success")
 
                     FileClose(FileNr)
                 Else
@@ -306,7 +306,7 @@ Public Class frmHaupt
 
                     FileOpen(FileNr, My.Settings.DestinationFolder & "Log.log", OpenMode.Append)
 
-                    PrintLine(FileNr, SourceMeasurementRoutines(index).ToString & vbTab & "|" & vbTab & "fail")
+                    PrintLine(FileNr, SourceMeasurementRoutines(index) & vbTab & "|" & vbTab & "fail")
 
                     FileClose(FileNr)
                 End If
@@ -392,11 +392,11 @@ Public Class frmHaupt
 
             Dim SourceMeasurementRoutine As String = DestinationFullFileName.Replace(My.Settings.DestinationFolder, My.Settings.SourceFolder)
 
-            Dim FileNr As String = FreeFile()
+            Dim FileNr As Integer = FreeFile()
 
             FileOpen(FileNr, My.Settings.DestinationFolder & "Log.log", OpenMode.Append)
 
-            PrintLine(FileNr, SourceMeasurementRoutine.ToString & vbTab & "|" & vbTab & "success")
+            PrintLine(FileNr, SourceMeasurementRoutine & vbTab & "|" & vbTab & "success")
 
             FileClose(FileNr)
 
