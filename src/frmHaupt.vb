@@ -608,10 +608,9 @@ Public Class frmHaupt
     ''' disposed once it has closed, or at once when it isn't shown.
     ''' </summary>
     Private Sub tbxSourceFolder_MouseDown(sender As Object, e As MouseEventArgs) Handles tbxSourceFolder.MouseDown
-        Dim Sub_Menu_Item As New ToolStripMenuItem
+        Dim Sub_Menu_Item As New ToolStripMenuItem("Open folder")
         Dim oMain_Menu = New ContextMenuStrip
 
-        Sub_Menu_Item = New ToolStripMenuItem("Open folder")
         AddHandler Sub_Menu_Item.Click, AddressOf tbxSourceFolder_Click
         AddHandler oMain_Menu.Closed, Sub() BeginInvoke(New Action(AddressOf oMain_Menu.Dispose))
 
@@ -625,10 +624,9 @@ Public Class frmHaupt
     End Sub
 
     Private Sub txtDestinationFolder_MouseDown(sender As Object, e As MouseEventArgs) Handles txtDestinationFolder.MouseDown
-        Dim Sub_Menu_Item As New ToolStripMenuItem
+        Dim Sub_Menu_Item As New ToolStripMenuItem("Open folder")
         Dim oMain_Menu = New ContextMenuStrip
 
-        Sub_Menu_Item = New ToolStripMenuItem("Open folder")
         AddHandler Sub_Menu_Item.Click, AddressOf txtDestinationFolder_Click
         AddHandler oMain_Menu.Closed, Sub() BeginInvoke(New Action(AddressOf oMain_Menu.Dispose))
 
