@@ -14,7 +14,7 @@ Public Class frmHaupt
     ''' <summary>
     ''' This is created but not started, so the IsAlive checks before the first run see False.
     ''' </summary>
-    Private ConvertMeasurementRoutines_ As New System.Threading.Thread(AddressOf ConvertMessermentRoutines)
+    Private ConvertMeasurementRoutines_ As New System.Threading.Thread(AddressOf ConvertMeasurementRoutines)
     Public WithEvents PCD_Events As PCDLRN.ApplicationObjectEvents
     Dim PCD_App As PCDLRN.Application
     Dim PCD_Part As PCDLRN.PartProgram
@@ -201,11 +201,11 @@ Public Class frmHaupt
         butStopConvertation.Enabled = True
         PCD_App.Visible = PCDMISVisible
         ' A new Thread is needed for every run because a started thread can't be started again.
-        ConvertMeasurementRoutines_ = New System.Threading.Thread(AddressOf ConvertMessermentRoutines)
+        ConvertMeasurementRoutines_ = New System.Threading.Thread(AddressOf ConvertMeasurementRoutines)
         ConvertMeasurementRoutines_.Start()
     End Sub
 
-    Sub ConvertMessermentRoutines()
+    Sub ConvertMeasurementRoutines()
         ' The log is read again at the start of every run, so entries from earlier runs also
         ' decide which routines are skipped.
         LogFileInformations = New List(Of String)
