@@ -7,8 +7,6 @@ Public Class frmHaupt
 
 #Region "Varaibels"
 
-    Private MainForm = Me
-   
     Dim CurConvertionInfo As Windows.Forms.Label
     Dim StopConvertation As Windows.Forms.Button
     ''' <summary>
@@ -246,10 +244,9 @@ Public Class frmHaupt
             DestinationFullFileName = SourceMeasurementRoutines(index).Replace(My.Settings.SourceFolder, My.Settings.DestinationFolder)
 
             If PartProgramConverted(LogFileInformations, DestinationFullFileName) = False Then
-                ' This method runs on a worker thread, so label updates are marshalled to the UI
-                ' thread. MainForm is untyped, so these calls are late-bound.
-                If MainForm.invokerequired Then
-                    MainForm.invoke(Sub() CurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index)))
+                ' This method runs on a worker thread, so label updates are marshalled to the UI thread.
+                If Me.InvokeRequired Then
+                    Me.Invoke(New Action(Sub() CurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index))))
                 Else
                     CurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index))
                 End If
@@ -326,8 +323,8 @@ Public Class frmHaupt
 
         DestinationFullFileName = String.Empty
         
-        If MainForm.invokerequired Then
-            MainForm.invoke(
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(
                 Sub()
                     CurConvertionInfo.Text = String.Empty
                     StopConvertation.Enabled = False
@@ -337,7 +334,7 @@ Public Class frmHaupt
                         ConvertMeasurementRoutines_.Abort()
                     End If
                 End Sub
-            )
+            ))
         Else
             CurConvertionInfo.Text = String.Empty
             StopConvertation.Enabled = False
@@ -407,14 +404,14 @@ Public Class frmHaupt
 
         PCD_App.Visible = PCDMISVisible
 
-        If MainForm.invokerequired Then
-            MainForm.invoke(
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(
                 Sub()
                     CurConvertionInfo.Text = String.Empty
                     StopConvertation.Enabled = False
                     butConvert.Enabled = True
                 End Sub
-            )
+            ))
         Else
             CurConvertionInfo.Text = String.Empty
             StopConvertation.Enabled = False
