@@ -7,8 +7,6 @@ Public Class frmHaupt
 
 #Region "Varaibels"
 
-    Dim CurConvertionInfo As Windows.Forms.Label
-    Dim StopConvertation As Windows.Forms.Button
     ''' <summary>
     ''' This is created but not started, so the IsAlive checks before the first run see False.
     ''' </summary>
@@ -59,9 +57,6 @@ Public Class frmHaupt
             Me.Text = Me.Text & " to PC-DMIS " & PCD_App.VersionString
 
             PCDMISVisible = PCD_App.Visible
-
-            CurConvertionInfo = lblCurConvertionInfo
-            StopConvertation = butStopConvertation
 
             tbxSourceFolder.Text = My.Settings.SourceFolder
             txtDestinationFolder.Text = My.Settings.DestinationFolder
@@ -246,9 +241,9 @@ Public Class frmHaupt
             If PartProgramConverted(LogFileInformations, DestinationFullFileName) = False Then
                 ' This method runs on a worker thread, so label updates are marshalled to the UI thread.
                 If Me.InvokeRequired Then
-                    Me.Invoke(New Action(Sub() CurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index))))
+                    Me.Invoke(New Action(Sub() lblCurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index))))
                 Else
-                    CurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index))
+                    lblCurConvertionInfo.Text = Path.GetFileName(SourceMeasurementRoutines(index))
                 End If
 
                 If IO.Directory.Exists(Path.GetDirectoryName(DestinationFullFileName)) = False Then
@@ -326,8 +321,8 @@ Public Class frmHaupt
         If Me.InvokeRequired Then
             Me.Invoke(New Action(
                 Sub()
-                    CurConvertionInfo.Text = String.Empty
-                    StopConvertation.Enabled = False
+                    lblCurConvertionInfo.Text = String.Empty
+                    butStopConvertation.Enabled = False
                     butConvert.Enabled = True
 
                     If ConvertMeasurementRoutines_.IsAlive = True Then
@@ -336,8 +331,8 @@ Public Class frmHaupt
                 End Sub
             ))
         Else
-            CurConvertionInfo.Text = String.Empty
-            StopConvertation.Enabled = False
+            lblCurConvertionInfo.Text = String.Empty
+            butStopConvertation.Enabled = False
             butConvert.Enabled = True
 
             If ConvertMeasurementRoutines_.IsAlive = True Then
@@ -407,14 +402,14 @@ Public Class frmHaupt
         If Me.InvokeRequired Then
             Me.Invoke(New Action(
                 Sub()
-                    CurConvertionInfo.Text = String.Empty
-                    StopConvertation.Enabled = False
+                    lblCurConvertionInfo.Text = String.Empty
+                    butStopConvertation.Enabled = False
                     butConvert.Enabled = True
                 End Sub
             ))
         Else
-            CurConvertionInfo.Text = String.Empty
-            StopConvertation.Enabled = False
+            lblCurConvertionInfo.Text = String.Empty
+            butStopConvertation.Enabled = False
             butConvert.Enabled = True
         End If
     End Sub
