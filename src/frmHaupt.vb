@@ -96,29 +96,28 @@ Public Class frmHaupt
 
     Private Sub butSourceFolder_Click(sender As Object, e As EventArgs) Handles butSourceFolder.Click
         DialogFolderBrowser = New OpenFolderDialog
-        Dim DialogFolderBrowser_ = DialogFolderBrowser
 
         If IO.Directory.Exists(My.Settings.SourceFolder) Then
-            DialogFolderBrowser_.InitialDirectory = My.Settings.SourceFolder
+            DialogFolderBrowser.InitialDirectory = My.Settings.SourceFolder
         End If
 
-        Dim Result As DialogResult = DialogFolderBrowser_.ShowDialog()
+        Dim Result As DialogResult = DialogFolderBrowser.ShowDialog()
 
         If Result = Windows.Forms.DialogResult.OK Then
 
             ' The chosen folder may not equal the other folder, which is stored with a trailing
             ' separator, or the C:\ root.
-            Select Case My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath Or My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar Or DialogFolderBrowser_.SelectedPath = "C:\"
+            Select Case My.Settings.DestinationFolder = DialogFolderBrowser.SelectedPath Or My.Settings.DestinationFolder = DialogFolderBrowser.SelectedPath & IO.Path.DirectorySeparatorChar Or DialogFolderBrowser.SelectedPath = "C:\"
                 Case True
                     MsgBox("Source folder can't be equals destination or C:\ folder!!!", MsgBoxStyle.Information + MsgBoxStyle.SystemModal)
                 Case False
                     ' The stored folder always ends in the directory separator ("\" on Windows). Both
                     ' the path mapping and the "Log.log" concatenation depend on that.
-                    Select Case Strings.Right(DialogFolderBrowser_.SelectedPath, 1) <> IO.Path.DirectorySeparatorChar
+                    Select Case Strings.Right(DialogFolderBrowser.SelectedPath, 1) <> IO.Path.DirectorySeparatorChar
                         Case True
-                            My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar
+                            My.Settings.SourceFolder = DialogFolderBrowser.SelectedPath & IO.Path.DirectorySeparatorChar
                         Case False
-                            My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath
+                            My.Settings.SourceFolder = DialogFolderBrowser.SelectedPath
                     End Select
 
                     tbxSourceFolder.Text = My.Settings.SourceFolder
@@ -135,25 +134,24 @@ Public Class frmHaupt
 
     Private Sub butDestinationFolder_Click(sender As Object, e As EventArgs) Handles butDestinationFolder.Click
         DialogFolderBrowser = New OpenFolderDialog
-        Dim DialogFolderBrowser_ = DialogFolderBrowser
 
         If IO.Directory.Exists(My.Settings.DestinationFolder) Then
-            DialogFolderBrowser_.InitialDirectory = My.Settings.DestinationFolder
+            DialogFolderBrowser.InitialDirectory = My.Settings.DestinationFolder
         End If
 
-        Dim Result As DialogResult = DialogFolderBrowser_.ShowDialog()
+        Dim Result As DialogResult = DialogFolderBrowser.ShowDialog()
 
         If Result = Windows.Forms.DialogResult.OK Then
 
-            Select Case My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath Or My.Settings.SourceFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar Or DialogFolderBrowser_.SelectedPath = "C:\"
+            Select Case My.Settings.SourceFolder = DialogFolderBrowser.SelectedPath Or My.Settings.SourceFolder = DialogFolderBrowser.SelectedPath & IO.Path.DirectorySeparatorChar Or DialogFolderBrowser.SelectedPath = "C:\"
                 Case True
                     MsgBox("Destination folder can't be equals source or C:\ folder!!!", MsgBoxStyle.Information + MsgBoxStyle.SystemModal)
                 Case False
-                    Select Case Strings.Right(DialogFolderBrowser_.SelectedPath, 1) <> IO.Path.DirectorySeparatorChar
+                    Select Case Strings.Right(DialogFolderBrowser.SelectedPath, 1) <> IO.Path.DirectorySeparatorChar
                         Case True
-                            My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath & IO.Path.DirectorySeparatorChar
+                            My.Settings.DestinationFolder = DialogFolderBrowser.SelectedPath & IO.Path.DirectorySeparatorChar
                         Case False
-                            My.Settings.DestinationFolder = DialogFolderBrowser_.SelectedPath
+                            My.Settings.DestinationFolder = DialogFolderBrowser.SelectedPath
                     End Select
 
                     txtDestinationFolder.Text = My.Settings.DestinationFolder
